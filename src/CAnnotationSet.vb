@@ -1,14 +1,15 @@
+Imports System
 Imports System.Xml.Serialization
 Imports System.Drawing
 Imports System.ComponentModel
 
 Imports System.Drawing.Drawing2D
 
-Imports TORTERIO.TORTERIOGeometrics
-Imports TORTERIO.HTML
+Imports ISH.ISHGeometrics
+Imports ISH.HTML
 Imports System.Drawing.Imaging
-Imports TORTERIO.TORTERIO2DEngine
-Imports TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects
+Imports ISH.ISH2DEngine
+Imports ISH.ISH2DEngine.ISHGraphObjects
 
 
 ''' <summary>
@@ -52,7 +53,7 @@ Public Class CAnnotationSet
     Private isFirstOpen As Boolean = True
 
     Private m_HTMLCode As String
-    Private m_BasePoint As TORTERIOPoint
+    Private m_BasePoint As ISHPoint
 
     Private m_InitialContainer As InitialContainer
     Private m_Rotate As Boolean
@@ -675,7 +676,7 @@ Public Property Name() As String
             If isFirstOpen Then
                 Try
                     Dim tmp As String
-                    tmp = TORTERIO.PropertyService.Get("RKVView.Saettigung.Value")
+                    tmp = ISH.PropertyService.Get("RKVView.Saettigung.Value")
 
                     If tmp <> "" Then
                         If CInt(tmp) > 100 Then
@@ -773,12 +774,12 @@ Public Property Name() As String
         End Get
     End Property
     <Browsable(False)> _
-    Public Property BasePoint() As TORTERIOPoint
+    Public Property BasePoint() As ISHPoint
         Get
             Return m_BasePoint
 
         End Get
-        Set(ByVal Value As TORTERIOPoint)
+        Set(ByVal Value As ISHPoint)
             m_BasePoint = Value
         End Set
     End Property

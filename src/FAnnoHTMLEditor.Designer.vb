@@ -26,7 +26,7 @@ Partial Class FAnnoHTMLEditor
         Dim resources As ComponentModel.ComponentResourceManager = New ComponentModel.ComponentResourceManager(GetType(FAnnoHTMLEditor))
         cmdClose = New Button()
         cmdCancel = New Button()
-        trvCats = New TORTERIO.TORTERIO_TreeView()
+        trvCats = New ISH.ISH_TreeView()
         TabControl1 = New TabControl()
         tabEdit = New TabPage()
         elHostEditor = New Integration.ElementHost()
@@ -325,7 +325,7 @@ Partial Class FAnnoHTMLEditor
     End Sub
     Friend WithEvents cmdClose As Button
     Friend WithEvents cmdCancel As Button
-    Friend WithEvents trvCats As TORTERIO.TORTERIO_TreeView
+    Friend WithEvents trvCats As ISH.ISH_TreeView
     Friend WithEvents TabControl1 As TabControl
     Friend WithEvents tabEdit As TabPage
     Friend WithEvents elHostEditor As Integration.ElementHost

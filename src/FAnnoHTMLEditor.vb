@@ -1,14 +1,14 @@
-Imports TORTERIO.TORTERIO2DEngine
-Imports TORTERIO.TORTERIO2DEngine.TORTERIODocuments
-Imports TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects
-Imports TORTERIO.PlugInLib
-Imports TORTERIO.XMLStructure
+Imports ISH.ISH2DEngine
+Imports ISH.ISH2DEngine.ISHDocuments
+Imports ISH.ISH2DEngine.ISHGraphObjects
+Imports ISH.PlugInLib
+Imports ISH.XMLStructure
 Imports System.ComponentModel
 Imports System.Text.RegularExpressions
 Public Class FAnnoHTMLEditor
     Public Property AnnotationSet As CAnnotationSet
     Public Property HTMLCode As String
-    Private m_CollectedData As Dictionary(Of String, Dictionary(Of String, TORTERIO.PropertyValue))
+    Private m_CollectedData As Dictionary(Of String, Dictionary(Of String, ISH.PropertyValue))
     Private m_Annotations As New Dictionary(Of ISHGBase, CAnnotationSet)
     Private WithEvents m_RTEditor As RichTextEditor
     Private m_EnableEvents As Object = True

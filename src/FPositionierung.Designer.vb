@@ -42,7 +42,7 @@ Partial Class FPositionierung
         Me.cmdSave = New System.Windows.Forms.Button()
         Me.cmdReload = New System.Windows.Forms.Button()
         Me.Panel2 = New System.Windows.Forms.Panel()
-        Me.dgPosition = New TORTERIO.ADGV.AdvancedDataGridView()
+        Me.dgPosition = New ISH.ADGV.AdvancedDataGridView()
         Me.cmsAuswahl = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.cmnuAlle = New System.Windows.Forms.ToolStripMenuItem()
         Me.cmnuKeine = New System.Windows.Forms.ToolStripMenuItem()
@@ -52,7 +52,7 @@ Partial Class FPositionierung
         Me.cmdSaveEingabe = New System.Windows.Forms.Button()
         Me.chkShowAlleRaueme = New System.Windows.Forms.CheckBox()
         Me.FlowLayoutPanel2 = New System.Windows.Forms.FlowLayoutPanel()
-        Me.DataGridFilterBox1 = New TORTERIO.DataGridFilterBox()
+        Me.DataGridFilterBox1 = New ISH.DataGridFilterBox()
         Me.lblFilterCount = New System.Windows.Forms.Label()
         Me.chkShowAlleRauemeLiegenschaft = New System.Windows.Forms.CheckBox()
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
@@ -247,7 +247,7 @@ Partial Class FPositionierung
         'Panel2
         '
         Me.Panel2.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Panel2.BackColor = TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.AccentColor
+        Me.Panel2.BackColor = ISH.ISH_Theming.Theming.CurrentTheme.AccentColor
         Me.TableLayoutPanel1.SetColumnSpan(Me.Panel2, 6)
         Me.Panel2.Location = New System.Drawing.Point(3, 113)
         Me.Panel2.Name = "Panel2"
@@ -272,9 +272,9 @@ Partial Class FPositionierung
         Me.dgPosition.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.TableLayoutPanel1.SetColumnSpan(Me.dgPosition, 6)
         Me.dgPosition.ContextMenuStrip = Me.cmsAuswahl
-        Me.dgPosition.DefaultCellBehavior = CType((((TORTERIO.ADGV.ADGVColumnHeaderCellBehavior.showSortAscendingMenuItem Or TORTERIO.ADGV.ADGVColumnHeaderCellBehavior.showSortDescendingMenuItem) _
-            Or TORTERIO.ADGV.ADGVColumnHeaderCellBehavior.showSortMenuItemSeparator) _
-            Or TORTERIO.ADGV.ADGVColumnHeaderCellBehavior.showFilterMenuItem), TORTERIO.ADGV.ADGVColumnHeaderCellBehavior)
+        Me.dgPosition.DefaultCellBehavior = CType((((ISH.ADGV.ADGVColumnHeaderCellBehavior.showSortAscendingMenuItem Or ISH.ADGV.ADGVColumnHeaderCellBehavior.showSortDescendingMenuItem) _
+            Or ISH.ADGV.ADGVColumnHeaderCellBehavior.showSortMenuItemSeparator) _
+            Or ISH.ADGV.ADGVColumnHeaderCellBehavior.showFilterMenuItem), ISH.ADGV.ADGVColumnHeaderCellBehavior)
         DataGridViewCellStyle3.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
         DataGridViewCellStyle3.BackColor = System.Drawing.SystemColors.Window
         DataGridViewCellStyle3.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -282,7 +282,7 @@ Partial Class FPositionierung
         DataGridViewCellStyle3.SelectionBackColor = System.Drawing.Color.Khaki
         DataGridViewCellStyle3.SelectionForeColor = System.Drawing.SystemColors.ControlText
         DataGridViewCellStyle3.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
-        Me.dgPosition.DefaultDateTimeGrouping = TORTERIO.ADGV.ADGVFilterMenuDateTimeGrouping.Years_Months_Days_Hours_Minutes_Seconds
+        Me.dgPosition.DefaultDateTimeGrouping = ISH.ADGV.ADGVFilterMenuDateTimeGrouping.Years_Months_Days_Hours_Minutes_Seconds
         Me.dgPosition.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgPosition.EnableHeadersVisualStyles = False
         Me.dgPosition.Location = New System.Drawing.Point(0, 122)
@@ -478,12 +478,12 @@ Partial Class FPositionierung
     Friend WithEvents cmdClose As System.Windows.Forms.Button
     Friend WithEvents cmdSave As System.Windows.Forms.Button
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
-    Friend WithEvents dgPosition As TORTERIO.ADGV.AdvancedDataGridView
+    Friend WithEvents dgPosition As ISH.ADGV.AdvancedDataGridView
     Friend WithEvents chkShowAlleRaueme As System.Windows.Forms.CheckBox
     Friend WithEvents cmdSaveEingabe As System.Windows.Forms.Button
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents FlowLayoutPanel2 As FlowLayoutPanel
-    Friend WithEvents DataGridFilterBox1 As TORTERIO.DataGridFilterBox
+    Friend WithEvents DataGridFilterBox1 As ISH.DataGridFilterBox
     Friend WithEvents lblFilterCount As Label
     Friend WithEvents cmsAuswahl As ContextMenuStrip
     Friend WithEvents cmnuAlle As ToolStripMenuItem

@@ -1,11 +1,11 @@
-Imports TORTERIO
-Imports TORTERIO.ADGV
-Imports TORTERIO.BLL
-Imports TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects
-Imports TORTERIO.XMLStructure
+Imports ISH
+Imports ISH.ADGV
+Imports ISH.BLL
+Imports ISH.ISH2DEngine.ISHGraphObjects
+Imports ISH.XMLStructure
 
 Public Class FPositionierung
-    Private m_ds As TORTERIODataSource
+    Private m_ds As ISHDataSource
     Private m_dt As DataTable
     Private m_Beschriftung As String = ""
     Private m_SelectedElements() As String
@@ -37,7 +37,7 @@ Public Class FPositionierung
         End Set
     End Property
 
-    Public Sub New(ds As TORTERIODataSource, Beschriftung As String)
+    Public Sub New(ds As ISHDataSource, Beschriftung As String)
 
         ' Dieser Aufruf ist für den Designer erforderlich.
         Try
@@ -315,11 +315,11 @@ Public Class FPositionierung
                             im.AddDataParameter("rkv_id", dr("rkv_id"))
                             im.AddDataParameter("beschriftung", lbBeschriftung.Text)
 
-                            im.AddDataParameter("cruid", TORTERIO.PlugInLib.PlugInManager.Instance.SecurityProvider.CurrentUser.ID)
+                            im.AddDataParameter("cruid", ISH.PlugInLib.PlugInManager.Instance.SecurityProvider.CurrentUser.ID)
                             im.AddDataParameter("crdat", Now)
                             im.PerformInsert()
                         Else
-                            im.AddDataParameter("chuid", TORTERIO.PlugInLib.PlugInManager.Instance.SecurityProvider.CurrentUser.ID)
+                            im.AddDataParameter("chuid", ISH.PlugInLib.PlugInManager.Instance.SecurityProvider.CurrentUser.ID)
                             im.AddDataParameter("chdat", Now)
 
                             im.AddWhereParameter("beschriftung", lbBeschriftung.Text)
@@ -380,11 +380,11 @@ Public Class FPositionierung
                     im.AddDataParameter("beschriftung", lbBeschriftung.Text)
 
 
-                    im.AddDataParameter("cruid", TORTERIO.PlugInLib.PlugInManager.Instance.SecurityProvider.CurrentUser.ID)
+                    im.AddDataParameter("cruid", ISH.PlugInLib.PlugInManager.Instance.SecurityProvider.CurrentUser.ID)
                     im.AddDataParameter("crdat", Now)
                     im.PerformInsert()
                 Else
-                    im.AddDataParameter("chuid", TORTERIO.PlugInLib.PlugInManager.Instance.SecurityProvider.CurrentUser.ID)
+                    im.AddDataParameter("chuid", ISH.PlugInLib.PlugInManager.Instance.SecurityProvider.CurrentUser.ID)
                     im.AddDataParameter("chdat", Now)
 
                     im.AddWhereParameter("beschriftung", lbBeschriftung.Text)

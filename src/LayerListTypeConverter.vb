@@ -1,4 +1,4 @@
-Imports TORTERIO.XMLStructure.XMLStructureModule
+Imports ISH.XMLStructure.XMLStructureModule
 Imports System.ComponentModel
 Imports System
 
@@ -17,17 +17,17 @@ Public Class LayerListTypeConverter : Inherits StringConverter
 
             ' Cleared first so that without a document or layers the list ends empty, not stale.
             Values = String.Empty
-            If (Not TORTERIO.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc Is Nothing) AndAlso Not TORTERIO.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc Is Nothing Then
-                If TORTERIO.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.LayerManager.AllLayers.Count > 0 Then
+            If (Not ISH.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc Is Nothing) AndAlso Not ISH.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc Is Nothing Then
+                If ISH.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.LayerManager.AllLayers.Count > 0 Then
 
                     Dim aLayerList As New ArrayList
-                    For Each oLayer As TORTERIO.TORTERIO2DEngine.TORTERIOLayers.TORTERIOLayer In TORTERIO.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.LayerManager.AllLayers
+                    For Each oLayer As ISH.ISH2DEngine.ISHLayers.ISHLayer In ISH.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.LayerManager.AllLayers
                         aLayerList.Add(oLayer)
                     Next
 
                     ' Sorted with ClassComparer on Name before joining.
                     aLayerList.Sort(New GarlaRen.ClassComparer("Name"))
-                    For Each oLayer As TORTERIO.TORTERIO2DEngine.TORTERIOLayers.TORTERIOLayer In aLayerList
+                    For Each oLayer As ISH.ISH2DEngine.ISHLayers.ISHLayer In aLayerList
                         Values += oLayer.Name & ";"
                     Next
 

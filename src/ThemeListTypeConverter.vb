@@ -1,4 +1,4 @@
-Imports TORTERIO.XMLStructure.XMLStructureModule
+Imports ISH.XMLStructure.XMLStructureModule
 Imports System.ComponentModel
 Imports System
 
@@ -16,17 +16,17 @@ Public Class ThemeListTypeConverter
         Try
 
             ' Reads MainXMLDoc, while the layer list reads CurrentXMLDoc.
-            If Not TORTERIO.XMLStructure.XMLDocument.XMLDoc.MainXMLDoc Is Nothing Then
-                If Not TORTERIO.XMLStructure.XMLDocument.XMLDoc.MainXMLDoc.Themes Is Nothing Then
-                    If TORTERIO.XMLStructure.XMLDocument.XMLDoc.MainXMLDoc.Themes.Count > 0 Then
+            If Not ISH.XMLStructure.XMLDocument.XMLDoc.MainXMLDoc Is Nothing Then
+                If Not ISH.XMLStructure.XMLDocument.XMLDoc.MainXMLDoc.Themes Is Nothing Then
+                    If ISH.XMLStructure.XMLDocument.XMLDoc.MainXMLDoc.Themes.Count > 0 Then
 
                         Dim oSortArray As New ArrayList
-                        For Each oTheme As TORTERIO.XMLStructure.TORTERIOTheme In TORTERIO.XMLStructure.XMLDocument.XMLDoc.MainXMLDoc.Themes
+                        For Each oTheme As ISH.XMLStructure.ISHTheme In ISH.XMLStructure.XMLDocument.XMLDoc.MainXMLDoc.Themes
                             oSortArray.Add(oTheme)
                         Next
                         ' Sorted with ClassComparer on ThemeName before joining.
                         oSortArray.Sort(New GarlaRen.ClassComparer("ThemeName"))
-                        For Each oTheme As TORTERIO.XMLStructure.TORTERIOTheme In oSortArray
+                        For Each oTheme As ISH.XMLStructure.ISHTheme In oSortArray
                             ' pValues starts as Nothing, which concatenation treats as empty.
                             pValues += oTheme.ThemeName & ";"
                         Next
