@@ -254,6 +254,7 @@ Public Class CAnnotationSet
             Dim tMetaG As Graphics = Graphics.FromImage(tMetaOut)
             HtmlRenderer.Render(tMetaG, m_InitialContainer, RectangleF.Empty)
             tMetaG.Flush()
+            tMetaG.Dispose()
 
             ' Disposing the metafile completes the recording in the stream. Only after that is the
             ' stream published to m_Stream for DrawAnnotation to read.

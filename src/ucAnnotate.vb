@@ -378,7 +378,7 @@ Partial Public Class ucAnnotate
                     ' fallback below.
                     If tBase.GetType.Name = GetType(ISHGPolyLine).Name Then
                         Dim ppoly As ISHGPolyLine = DirectCast(tBase, ISHGPolyLine)
-                        Dim c As ISHPoint = New ISHPoint(ppoly.Points(0).X + ((ppoly.Points(0).X - ppoly.Points(ppoly.Points.Length / 2).X) / 2), ppoly.Points(0).Y + ((ppoly.Points(0).Y - ppoly.Points(ppoly.Points.Length / 2).Y) / 2), 0)
+                        Dim c As ISHPoint = New ISHPoint(ppoly.Points(0).X + ((ppoly.Points(ppoly.Points.Length / 2).X - ppoly.Points(0).X) / 2), ppoly.Points(0).Y + ((ppoly.Points(ppoly.Points.Length / 2).Y - ppoly.Points(0).Y) / 2), 0)
                         c.X += Anno.OffsetX
                         c.Y += Anno.OffsetY
                         Return c
@@ -888,8 +888,8 @@ Partial Public Class ucAnnotate
             NewStr = Regex.Replace(NewStr, "&rsaquo;", ">", RegexOptions.IgnoreCase)
             NewStr = Regex.Replace(NewStr, "&trade;", "(tm)", RegexOptions.IgnoreCase)
             NewStr = Regex.Replace(NewStr, "&frasl;", "/", RegexOptions.IgnoreCase)
-            NewStr = Regex.Replace(NewStr, "<", "<", RegexOptions.IgnoreCase)
-            NewStr = Regex.Replace(NewStr, ">", ">", RegexOptions.IgnoreCase)
+            NewStr = Regex.Replace(NewStr, "&lt;", "<", RegexOptions.IgnoreCase)
+            NewStr = Regex.Replace(NewStr, "&gt;", ">", RegexOptions.IgnoreCase)
             NewStr = Regex.Replace(NewStr, "&copy;", "(c)", RegexOptions.IgnoreCase)
             NewStr = Regex.Replace(NewStr, "&reg;", "(r)", RegexOptions.IgnoreCase)
             ' This runs last and removes any other entity of 2 to 6 characters. Example:

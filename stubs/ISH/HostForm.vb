@@ -24,7 +24,7 @@ Public Class HostForm
         Controls.Add(m_PlugInPanel)
         PlugInManager.Instance.PlanView = m_Plan
         XMLProject.ActiveProject = New XMLProject
-        For Each plugIn As AbstractPlugInUC In PlugInManager.Instance.LoadPlugIns(AppDomain.CurrentDomain.BaseDirectory)
+        For Each plugIn As AbstractPlugInUC In PlugInManager.Instance.LoadPlugIns(IO.Path.GetDirectoryName(GetType(HostForm).Assembly.Location))
             Dim info As PlugInInfoAttribute = CType(Attribute.GetCustomAttribute(plugIn.GetType, GetType(PlugInInfoAttribute)), PlugInInfoAttribute)
             If info.Hidden Then Continue For
             Dim parent As New Form With {.TopLevel = False, .Text = info.Name, .FormBorderStyle = FormBorderStyle.FixedToolWindow, .Size = New Size(m_PlugInPanel.Width - 10, 640)}

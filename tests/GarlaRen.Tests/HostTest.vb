@@ -22,15 +22,19 @@ Public MustInherit Class HostTest
     Private WithEvents m_DialogTimer As New Timer With {.Interval = 50}
 
     Protected Shared Function RepoPath(ByVal path As String) As String
-        Dim folder As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim folder As String = IO.Path.GetDirectoryName(GetType(HostTest).Assembly.Location)
         Do Until IO.Directory.Exists(IO.Path.Combine(folder, "stubs"))
             folder = IO.Path.GetDirectoryName(folder.TrimEnd(IO.Path.DirectorySeparatorChar))
         Loop
         Return IO.Path.Combine(folder, path)
     End Function
 
-    Protected Sub New()
+    ''' <param name="settings">host settings that differ from the sample's, as "key=value"</param>
+    Protected Sub New(ParamArray settings As String())
         PropertyService.Load(RepoPath("stubs/sample/host.settings"))
+        For Each setting As String In settings
+            PropertyService.Set(setting.Split("="c)(0), setting.Split("="c)(1))
+        Next
         PropertyService.Set("Host.Drawing", RepoPath("stubs/sample/plan.xml"))
         PropertyService.Set("Host.AppDataPath", AppData)
         IO.Directory.CreateDirectory(IO.Path.Combine(AppData, "Annotations"))
@@ -60,11 +64,38 @@ Public MustInherit Class HostTest
         Loop While Now < until
     End Sub
 
+    Protected Function Template(ByVal name As String) As ListViewItem
+        Return Annotate.lvAnnoSets.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = name)
+    End Function
+
+    Protected ReadOnly Property Plan As ISH.ISH2DEngine.ISHDocuments.ISHGDocument
+        Get
+            Return ISH.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc
+        End Get
+    End Property
+
+    Protected Function Element(ByVal name As String) As ISH.ISH2DEngine.ISHGraphObjects.ISHGBase
+        Return Plan.GraphObjects.Single(Function(o) o.Name = name)
+    End Function
+
+    ''' <summary>Starts the rebuild where the timer's dispatcher call lands and waits for it.</summary>
+    Protected Function BuildLabels() As Dictionary(Of String, List(Of CAnnotationSet))
+        Priv(Annotate, "cmdBuildAnnotations_Click", Nothing, EventArgs.Empty)
+        Dim task As AnnotateTask = CType(Priv(Annotate, "m_WorkerBuildAnnos"), AnnotateTask)
+        Do While task.IsBusy
+            Pump(20)
+        Loop
+        Pump(100)
+        Return CType(Priv(Annotate, "m_Annotations"), Dictionary(Of String, List(Of CAnnotationSet)))
+    End Function
+
     ''' <summary>Reads or calls a private member of an object.</summary>
     Protected Shared Function Priv(ByVal target As Object, ByVal name As String, ParamArray args As Object()) As Object
         Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
         Dim field As FieldInfo = target.GetType.GetField(name, flags)
         If field IsNot Nothing Then Return field.GetValue(target)
+        Dim prop As PropertyInfo = target.GetType.GetProperty(name, flags)
+        If prop IsNot Nothing Then Return prop.GetValue(target)
         Return target.GetType.GetMethod(name, flags).Invoke(target, args)
     End Function
 
