@@ -89,14 +89,30 @@ Public MustInherit Class HostTest
         Return CType(Priv(Annotate, "m_Annotations"), Dictionary(Of String, List(Of CAnnotationSet)))
     End Function
 
+    Protected ReadOnly Property RebuildTimer As Timers.Timer
+        Get
+            Return CType(Priv(Annotate, "m_TimerBuildAnnos"), Timers.Timer)
+        End Get
+    End Property
+
     ''' <summary>Reads or calls a private member of an object.</summary>
     Protected Shared Function Priv(ByVal target As Object, ByVal name As String, ParamArray args As Object()) As Object
         Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
-        Dim field As FieldInfo = target.GetType.GetField(name, flags)
-        If field IsNot Nothing Then Return field.GetValue(target)
+        Dim type As Type = target.GetType
+        Do While type IsNot Nothing
+            Dim field As FieldInfo = type.GetField(name, flags)
+            If field IsNot Nothing Then Return field.GetValue(target)
+            type = type.BaseType
+        Loop
         Dim prop As PropertyInfo = target.GetType.GetProperty(name, flags)
         If prop IsNot Nothing Then Return prop.GetValue(target)
         Return target.GetType.GetMethod(name, flags).Invoke(target, args)
+    End Function
+
+    ''' <summary>The rows of a property grid by their label.</summary>
+    Protected Shared Function GridRows(ByVal grid As PropertyGrid) As Dictionary(Of String, GridItem)
+        Dim root As GridItem = CType(Priv(grid, "root_grid_item"), GridItem)
+        Return root.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).ToDictionary(Function(r) r.Label)
     End Function
 
     ''' <summary>Dialogs that the test opens are answered here; the default answers message boxes.</summary>
@@ -115,6 +131,8 @@ Public MustInherit Class HostTest
 
     Public Sub Dispose() Implements IDisposable.Dispose
         m_DialogTimer.Stop()
+        ' The next test starts a host of its own: the listeners of this one's plug-ins go.
+        GetType(SessionService).GetField("SessionValueChangedEvent", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, Nothing)
         Host.Close()
         Host.Dispose()
         IO.Directory.Delete(AppData, True)
