@@ -31,11 +31,15 @@ Public Class LabelDrawingTests
     End Function
 
     Private Shared Function RedWidth(ByVal image As Bitmap, ByVal center As PointF) As Integer
-        Return Enumerable.Range(CInt(center.X) - 60, 120).Count(Function(x) IsRed(image.GetPixel(x, CInt(center.Y))))
+        Return Enumerable.Range(CInt(center.X) - 100, 200).Count(Function(x) IsRed(image.GetPixel(x, CInt(center.Y))))
     End Function
 
     <Fact>
     Public Sub StoredPositionsMoveScaleAndHideTheDrawnLabels()
+        ' Areas up to 30 m² are drawn at twice the size.
+        Dim raumnummer As CAnnotationSet = CType(Template("Raumnummer").Tag, CAnnotationSet)
+        raumnummer.CadScaleStepLowArea = 30
+        raumnummer.CadScaleStepLow = 2
         Annotate.chkAnnotate.Checked = True
         Dim labels As Dictionary(Of String, List(Of CAnnotationSet)) = BuildLabels()
         ' Mono records no metafile, so each label gets a red picture in place of its rendered HTML.
@@ -60,8 +64,13 @@ Public Class LabelDrawingTests
         Dim f2 As PointF = Plan.TransformPoint(New ISHPoint(9 + 1, 2.5 - 0.5))
         Assert.True(IsRed(image.GetPixel(CInt(f1.X), CInt(f1.Y))))
         Assert.True(IsRed(image.GetPixel(CInt(f2.X), CInt(f2.Y))))
-        Dim f2Unmoved As PointF = Plan.TransformPoint(New ISHPoint(9, 2.5))
-        Assert.False(IsRed(image.GetPixel(CInt(f2Unmoved.X), CInt(f2Unmoved.Y))))
+        ' 1.3 m to the right of the moved label's centre is red, 1.3 m to the left of the unmoved one's is not.
+        Dim f2Right As PointF = Plan.TransformPoint(New ISHPoint(11.3, 2))
+        Assert.True(IsRed(image.GetPixel(CInt(f2Right.X), CInt(f2Right.Y))))
+        Dim f2UnmovedLeft As PointF = Plan.TransformPoint(New ISHPoint(7.7, 2.5))
+        Assert.False(IsRed(image.GetPixel(CInt(f2UnmovedLeft.X), CInt(f2UnmovedLeft.Y))))
+        ' 40 pixels at the template's 12 points, drawn at 14 points (0.3 m), twice, plus 5.
+        Assert.InRange(RedWidth(image, f1), 90, 105)
         Assert.InRange(RedWidth(image, f2) / RedWidth(image, f1), 1.3, 1.8)
         Dim f3 As PointF = Plan.TransformPoint(New ISHPoint(6, 6))
         Assert.False(IsRed(image.GetPixel(CInt(f3.X), CInt(f3.Y))))

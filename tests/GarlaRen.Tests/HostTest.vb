@@ -115,11 +115,11 @@ Public MustInherit Class HostTest
         Return root.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).ToDictionary(Function(r) r.Label)
     End Function
 
-    ''' <summary>Dialogs that the test opens are answered here; the default answers message boxes.</summary>
+    ''' <summary>Dialogs that the test opens are answered here: the text of a message box, or
+    ''' the title of another dialog, is recorded and the dialog answered with MessageAnswer.</summary>
     Protected Overridable Sub AnswerDialog(ByVal dialog As Form)
         Dim text As FieldInfo = dialog.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-        If text Is Nothing Then Return
-        Messages.Add(CStr(text.GetValue(dialog)))
+        Messages.Add(If(text Is Nothing, dialog.Text, CStr(text?.GetValue(dialog))))
         dialog.DialogResult = MessageAnswer
     End Sub
 

@@ -115,6 +115,15 @@ Public Class TemplateTests
         set1.Background = "Yellow"
         Assert.Equal(Color.FromArgb(255, 10, 128, 255), Priv(set1, "m_BorderColorC"))
         Assert.Equal(Color.Yellow, Priv(set1, "m_BackgroundC"))
+
+        ' The colour dialog starts at the value; OK gives its colour as a name or #RRGGBB, Abbrechen keeps the value.
+        Dim editor As New UIColorEditor
+        MessageAnswer = DialogResult.OK
+        Assert.Equal("#0A80FF", editor.EditValue(Nothing, Nothing, "#0A80FF"))
+        Assert.Equal("Yellow", editor.EditValue(Nothing, Nothing, "Yellow"))
+        MessageAnswer = DialogResult.Cancel
+        Assert.Equal("#123456", editor.EditValue(Nothing, Nothing, "#123456"))
+        Assert.Equal(3, Messages.Count)
     End Sub
 End Class
 
