@@ -16,12 +16,6 @@ Public Class DRARALIODataCollector
     Private m_Data As Dictionary(Of String, Dictionary(Of String, PropertyValue))
     Private m_Doc As XMLDocument.XMLDoc
 
-    Public Overrides Sub XMLDocChanged(ByVal CurrXMLDoc As XMLDocument.XMLDoc)
-        SyncLock Me
-            m_Data = Nothing
-        End SyncLock
-    End Sub
-
     Public Overrides Function QueryInformation(ByVal Key As String, ByVal Sender As String) As Object
         If Key <> "CollectedData" Then Return Nothing
         SyncLock Me

@@ -40,8 +40,7 @@ Namespace XamlToHtmlParser
                 ElseIf rest(0) = """"c OrElse rest(0) = "'"c Then
                     Dim closing As Integer = rest.IndexOf(rest(0), 1)
                     If closing < 0 Then closing = rest.Length
-                    Token(HtmlTokenType.Atom, rest.Substring(1, closing - 1), Math.Min(closing + 1, rest.Length))
-                    Return HtmlTokenType.Atom
+                    Return Token(HtmlTokenType.Atom, rest.Substring(1, closing - 1), Math.Min(closing + 1, rest.Length))
                 End If
                 Dim word As String = New String(rest.TakeWhile(Function(c) Not Char.IsWhiteSpace(c) AndAlso c <> "="c AndAlso c <> ">"c AndAlso c <> "/"c).ToArray)
                 If word = "" Then word = rest.Substring(0, 1)

@@ -31,7 +31,8 @@ Namespace XamlToHtmlParser
             Dim style As String = ""
             Dim size As String = Inherited(run, "FontSize")
             If size IsNot Nothing Then style &= "font-size:" & Val(size).ToString("0.##", Globalization.CultureInfo.InvariantCulture) & ";"
-            If Inherited(run, "FontFamily") IsNot Nothing Then style &= "font-family:" & Inherited(run, "FontFamily") & ";"
+            Dim family As String = Inherited(run, "FontFamily")
+            If family IsNot Nothing Then style &= "font-family:" & family & ";"
             Dim weight As String = If(run.Ancestors.Any(Function(e) e.Name.LocalName = "Bold"), "Bold", Inherited(run, "FontWeight"))
             If weight IsNot Nothing Then style &= "font-weight:" & weight & ";"
             Dim fontStyle As String = If(run.Ancestors.Any(Function(e) e.Name.LocalName = "Italic"), "Italic", Inherited(run, "FontStyle"))

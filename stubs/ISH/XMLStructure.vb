@@ -53,8 +53,8 @@ Namespace XMLStructure
                 Dim element As ISHGBase
                 If e.Name = "polyline" Then
                     Dim poly As New ISHGPolyLine
-                    poly.Points = e.@points.Split(" "c).Select(Function(p) New ISHPoint(Val(p.Split(","c)(0)), Val(p.Split(","c)(1)))).ToArray
-                    If e.@annpoint IsNot Nothing Then poly.AnnotationPoint = New ISHPoint(Val(e.@annpoint.Split(","c)(0)), Val(e.@annpoint.Split(","c)(1)))
+                    poly.Points = e.@points.Split(" "c).Select(AddressOf ParsePoint).ToArray
+                    If e.@annpoint IsNot Nothing Then poly.AnnotationPoint = ParsePoint(e.@annpoint)
                     poly.X = poly.Points(0).X
                     poly.Y = poly.Points(0).Y
                     element = poly
@@ -68,6 +68,12 @@ Namespace XMLStructure
                 doc.GraphDoc.GraphObjects.Add(element)
             Next
             Return doc
+        End Function
+
+        ''' <summary>A point written as "x,y".</summary>
+        Private Function ParsePoint(ByVal text As String) As ISHPoint
+            Dim xy As String() = text.Split(","c)
+            Return New ISHPoint(Val(xy(0)), Val(xy(1)))
         End Function
     End Module
 End Namespace
