@@ -10,6 +10,9 @@ Public Class HostForm
 
     Private ReadOnly m_Plan As New PlanView With {.Dock = DockStyle.Fill}
     Private ReadOnly m_PlugInPanel As New FlowLayoutPanel With {.Dock = DockStyle.Right, .Width = 470, .FlowDirection = FlowDirection.TopDown, .AutoScroll = True}
+    ' The real host's UI thread has a WPF dispatcher, which plug-ins find by Dispatcher.FromThread;
+    ' CurrentDispatcher creates it for the thread that creates the window, before the plug-ins load.
+    Private ReadOnly m_UIDispatcher As System.Windows.Threading.Dispatcher = System.Windows.Threading.Dispatcher.CurrentDispatcher
 
     <STAThread>
     Public Shared Sub Main(ByVal args As String())
