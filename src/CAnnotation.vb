@@ -294,7 +294,8 @@ Public Class CAnnotation
   Public Property AnnosXMLSerialize As String
     Get
       ' Each entry is written as key, STX, value, CR, and the whole string is stored as UTF-8
-      ' Base64. A key or value that contains STX or CR would be split differently when read back.
+      ' Base64. A key that contains STX or CR, or a value that contains STX, would be split
+      ' differently when read back.
       Dim RetVal As String = ""
       For Each key As String In m_Annos.Keys
         RetVal &= key & vbStx & m_Annos(key) & vbCr
@@ -307,16 +308,20 @@ Public Class CAnnotation
       Dim AnnoBase64 As String = value
       Dim AnnoDecodedString As String = Encoding.UTF8.GetString(Convert.FromBase64String(AnnoBase64))
       Dim AnnoLines() As String = AnnoDecodedString.Split(vbCr)
-      For Each line As String In AnnoLines
+      Dim lastKey As String = Nothing
+      ' The piece after the trailing CR belongs to no entry.
+      For Each line As String In AnnoLines.Take(AnnoLines.Length - 1)
         Try
-          ' The trailing CR leaves an empty last piece. That piece, and any piece made only of
-          ' STX, is skipped here.
-          If line.Replace(vbStx, "") <> String.Empty Then
-            ' A piece without STX has no index 1. The exception is swallowed and the entry is
-            ' dropped.
+          If Not line.Contains(vbStx) Then
+            ' A piece without STX is a further line of the value before it, which held a CR.
+            If lastKey IsNot Nothing Then m_Annos(lastKey) &= vbCr & line
+          ElseIf line.Replace(vbStx, "") <> String.Empty Then
+            ' A piece made only of STX is skipped.
+            lastKey = Nothing
             Dim key As String = line.Split(vbStx)(0)
             Dim annoValue As String = line.Split(vbStx)(1)
             m_Annos.Add(key, annoValue)
+            lastKey = key
           End If
         Catch ex As Exception
         End Try
@@ -388,6 +393,10 @@ Public Class CAnnotation
 
     ' The saved transform is restored so that later drawing on g is not rotated.
     g.Transform = rot_old
+    drawFont.Dispose()
+    drawFontBold.Dispose()
+    rot.Dispose()
+    rot_old.Dispose()
   End Sub
 
   Public Sub DrawAnnotation(g As Graphics, fsize As Single, pt As PointF, Rotation As Double)
@@ -396,8 +405,7 @@ Public Class CAnnotation
 
   Public Function Clone() As Object Implements System.ICloneable.Clone
     ' Annos is copied into a new dictionary, so edits to the clone's lines do not reach this
-    ' instance. HorizontalAlignment, Font and ParentObjectId are not copied; the clone keeps its
-    ' defaults for them.
+    ' instance. ParentObjectId is not copied; the clone keeps its default for it.
     Dim retvalue As CAnnotation = New CAnnotation
     Dim AnnoClone As Dictionary(Of String, String) = New Dictionary(Of String, String)
     For Each key As String In Me.Annos.Keys
@@ -405,6 +413,8 @@ Public Class CAnnotation
     Next
     retvalue.Annos = AnnoClone
     retvalue.VerticalAlignment = Me.VerticalAlignment
+    retvalue.HorizontalAlignment = Me.HorizontalAlignment
+    retvalue.Font = Me.Font
 
 
     retvalue.CadScale = Me.CadScale

@@ -21,10 +21,10 @@ Public Class CAnnotationSet
     Implements ICloneable, IDisposable
 
     ''' <summary>
-    ''' Matches only digits directly after "font-size:", so sizes with a space or a unit are not
-    ''' changed.
+    ''' Matches only digits directly after "font-size:" that no further digit, point, comma, unit
+    ''' or percent sign follows, so sizes with a space or a unit are not changed.
     ''' </summary>
-    Private Shared FontSizeRegex As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("font-size:[0-9]+")
+    Private Shared FontSizeRegex As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("font-size:[0-9]+(?![0-9.,a-zA-Z%])")
 
     Private m_Name As String
     Private m_ObjectType As ObjectTypeEnum
@@ -742,14 +742,7 @@ Public Property Name() As String
             myHtmlCode = myHtmlCode.Replace(":Center", ":center").Replace(":Right", ":right").Replace(":Left", ":left")
 
             ' Adds the missing unit, so "font-size:12" becomes "font-size:12pt".
-            Dim z As Text.RegularExpressions.Match = FontSizeRegex.Match(myHtmlCode)
-
-            While z.Success
-                myHtmlCode = myHtmlCode.Replace(z.Value, z.Value + "pt")
-
-                z = z.NextMatch()
-
-            End While
+            myHtmlCode = FontSizeRegex.Replace(myHtmlCode, "$0pt")
 
 
             ' Each replacement changes the string, so the search restarts from the beginning. An
@@ -867,6 +860,8 @@ Public Property Name() As String
         newAnnoationSet.BorderThickness = BorderThickness
         newAnnoationSet.DrawBackground = DrawBackground
         newAnnoationSet.Background = Background
+        ' The clone takes this set's saturation, not the host setting of a first assignment.
+        newAnnoationSet.isFirstOpen = False
         newAnnoationSet.Alpha = Alpha
         newAnnoationSet.InitialContainer = InitialContainer
         newAnnoationSet.Rotate = Rotate

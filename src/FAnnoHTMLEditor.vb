@@ -141,12 +141,15 @@ Public Class FAnnoHTMLEditor
 
     Private Sub SetPicture()
         ' Keys are picked by position, so the navigator index relies on the key order matching the
-        ' order in which BuildPreviews added the previews.
+        ' order in which BuildPreviews added the previews. Without previews the position is -1.
+        If bndSource.Position < 0 Then Return
         Dim LBase = DirectCast(bndSource.DataSource, Dictionary(Of ISHGBase, CAnnotationSet)).Keys(bndSource.Position)
         Dim LAnno As CAnnotationSet = DirectCast(bndSource.DataSource, Dictionary(Of ISHGBase, CAnnotationSet))(LBase)
         ' Rendering happens once per preview and is reused when paging back.
         If Not LAnno.IsRendered Then
-            LAnno.RenderBitmap(Me.picPreview.CreateGraphics)
+            Using LGraphics As Graphics = Me.picPreview.CreateGraphics
+                LAnno.RenderBitmap(LGraphics)
+            End Using
         End If
         Me.picPreview.Image = LAnno.Image
         Me.tslRKVID.Text = LBase.RKVId

@@ -18,10 +18,10 @@ Public Class FAnnotationEditor
 
     Private Sub cmdPreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPreview.Click
         Try
-            Dim g As Graphics
-            g = picPreview.CreateGraphics
-            ' Drawn at the preview's centre; a repaint of the box clears it.
-            m_Annotation.DrawAnnotation(g, 10, picPreview.Width / 2, picPreview.Height / 2, 0)
+            Using g As Graphics = picPreview.CreateGraphics
+                ' Drawn at the preview's centre; a repaint of the box clears it.
+                m_Annotation.DrawAnnotation(g, 10, picPreview.Width / 2, picPreview.Height / 2, 0)
+            End Using
         Catch ex As Exception
 
         End Try

@@ -259,6 +259,7 @@ Partial Class FPositionierung
         Me.dgPosition.AllowUserToAddRows = False
         Me.dgPosition.AllowUserToDeleteRows = False
         DataGridViewCellStyle1.BackColor = System.Drawing.Color.Cornsilk
+        Me.dgPosition.AlternatingRowsDefaultCellStyle = DataGridViewCellStyle1
         Me.dgPosition.AutoSizeRowsMode = System.Windows.Forms.DataGridViewAutoSizeRowsMode.AllCells
         Me.dgPosition.BackgroundColor = System.Drawing.Color.White
         Me.dgPosition.BorderStyle = System.Windows.Forms.BorderStyle.None
@@ -269,6 +270,7 @@ Partial Class FPositionierung
         DataGridViewCellStyle2.SelectionBackColor = System.Drawing.Color.FromArgb(CType(CType(252, Byte), Integer), CType(CType(185, Byte), Integer), CType(CType(151, Byte), Integer))
         DataGridViewCellStyle2.SelectionForeColor = System.Drawing.SystemColors.ControlText
         DataGridViewCellStyle2.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgPosition.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle2
         Me.dgPosition.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.TableLayoutPanel1.SetColumnSpan(Me.dgPosition, 6)
         Me.dgPosition.ContextMenuStrip = Me.cmsAuswahl
@@ -282,6 +284,7 @@ Partial Class FPositionierung
         DataGridViewCellStyle3.SelectionBackColor = System.Drawing.Color.Khaki
         DataGridViewCellStyle3.SelectionForeColor = System.Drawing.SystemColors.ControlText
         DataGridViewCellStyle3.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.dgPosition.DefaultCellStyle = DataGridViewCellStyle3
         Me.dgPosition.DefaultDateTimeGrouping = ISH.ADGV.ADGVFilterMenuDateTimeGrouping.Years_Months_Days_Hours_Minutes_Seconds
         Me.dgPosition.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgPosition.EnableHeadersVisualStyles = False
@@ -296,6 +299,7 @@ Partial Class FPositionierung
         DataGridViewCellStyle4.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle4.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle4.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgPosition.RowHeadersDefaultCellStyle = DataGridViewCellStyle4
         Me.dgPosition.RowHeadersWidth = 25
         Me.dgPosition.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.CellSelect
         Me.dgPosition.ShowEditingIcon = False

@@ -165,12 +165,12 @@ Public Class FPositionierung
                             dr2 = m_dt.NewRow
                             dr2("rkv_id") = strRKVID
 
+                            Dim dt2 As DataTable = m_ds.RunQuery("select * from qrr_raum where rkv_id ='" & strRKVID.Replace("'", "''") & "'")
+                            If dt2.Rows.Count > 0 Then
+                                dr2("Tuersnr") = dt2.Rows(0)("Tuersnr")
+                                dr2("nutzung") = dt2.Rows(0)("nutzung")
+                            End If
                             If m_DicPosition.ContainsKey(strRKVID) Then
-                                Dim dt2 As DataTable = m_ds.RunQuery("select * from qrr_raum where rkv_id ='" & strRKVID.Replace("'", "''") & "'")
-                                If dt2.Rows.Count > 0 Then
-                                    dr2("Tuersnr") = dt2.Rows(0)("Tuersnr")
-                                    dr2("nutzung") = dt2.Rows(0)("nutzung")
-                                End If
                                 dr2("xwert") = m_DicPosition(strRKVID)("xwert")
                                 dr2("ywert") = m_DicPosition(strRKVID)("ywert")
                                 dr2("rotation") = m_DicPosition(strRKVID)("rotation")
@@ -293,12 +293,13 @@ Public Class FPositionierung
                         dt = m_ds.RunQuery(sql)
 
                         Dim im As InsertUpateManager = New InsertUpateManager(m_ds, "t_fm_elementposition")
-                        im.AddDataParameter("xwert", dr("xwert"))
-                        im.AddDataParameter("ywert", dr("ywert"))
+                        ' The decimal comma becomes a dot, for example "0,5" is stored as "0.5". An
+                        ' empty x, y or rotation stays NULL.
+                        im.AddDataParameter("xwert", If(IsDBNull(dr("xwert")), dr("xwert"), dr("xwert").ToString.Replace(",", ".")))
+                        im.AddDataParameter("ywert", If(IsDBNull(dr("ywert")), dr("ywert"), dr("ywert").ToString.Replace(",", ".")))
 
-                        im.AddDataParameter("rotation", dr("rotation"))
+                        im.AddDataParameter("rotation", If(IsDBNull(dr("rotation")), dr("rotation"), dr("rotation").ToString.Replace(",", ".")))
 
-                        ' The decimal comma becomes a dot, for example "0,5" is stored as "0.5".
                         im.AddDataParameter("skalierung", dr("scale").ToString.Replace(",", "."))
                         If IsDBNull(dr("hidden")) = True Then
                             im.AddDataParameter("hidden", 0)

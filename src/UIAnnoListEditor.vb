@@ -46,7 +46,7 @@ Public Class UIAnnoListEditor
                 editForm.Annos = CType(value, Dictionary(Of String, String))
             End If
             edSvc.ShowDialog(editForm)
-            If (context.Instance.GetType().Name = GetType(CAnnotationSet).Name) Then
+            If (context.Instance.GetType().Name = GetType(CAnnotation).Name) Then
                 CType(context.Instance, CAnnotation).Annos = editForm.Annos
             Else
                 value = CType(value, Object)

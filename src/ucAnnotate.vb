@@ -74,6 +74,8 @@ Partial Public Class ucAnnotate
         lvAnnoSets.LabelEdit = (PlugInLib.PlugInManager.Instance.SecurityProvider.GetInheritedSecPolicy("Beschriften").GroupLevel <= 100)
 
         cmnuPositionEdit.Enabled = (PlugInLib.PlugInManager.Instance.SecurityProvider.GetInheritedSecPolicy("Beschriften").GroupLevel <= 100)
+        cmdEditPosUnHide.Enabled = (PlugInLib.PlugInManager.Instance.SecurityProvider.GetInheritedSecPolicy("Beschriften").GroupLevel <= 100)
+        cmdEditPosReset.Enabled = (PlugInLib.PlugInManager.Instance.SecurityProvider.GetInheritedSecPolicy("Beschriften").GroupLevel <= 100)
 
         AddHandler FAnnotationEditor.AnnotationChanged, New FAnnotationEditor.AnnotationChangedEventHandler(AddressOf AnnoEditFormClosed)
         AddHandler UIAnnotationEditor.AnnotationChanged, New UIAnnotationEditor.AnnotationChangedEventHandler(AddressOf AnnoEditFormClosed)
@@ -244,8 +246,9 @@ Partial Public Class ucAnnotate
 
     Public Sub AnnoExtDraw(ByVal sender As Object, ByVal e As ExternalDrawObjectsEventArgs)
         ' Building clears and refills m_Annotations on the worker thread, so painting is skipped
-        ' until the worker finishes and never reads a half-built dictionary.
-        If m_WorkerBuildAnnos.IsBusy Then Exit Sub
+        ' until the worker finishes and never reads a half-built dictionary. Before the first
+        ' rebuild there is no worker and nothing built to draw.
+        If m_WorkerBuildAnnos IsNot Nothing AndAlso m_WorkerBuildAnnos.IsBusy Then Exit Sub
 
         ' Nothing is drawn during UpToEmf passes. Transform and smoothing are restored in Finally,
         ' so host drawing after this delegate is not affected.
@@ -615,7 +618,9 @@ Partial Public Class ucAnnotate
 
             If MyResult.Count > 0 Then
                 For Each wordres In MyResult
-                    WordList.Add(wordres.TagKey, wordres.Word)
+                    If Not WordList.ContainsKey(wordres.TagKey) Then
+                        WordList.Add(wordres.TagKey, wordres.Word)
+                    End If
                 Next
             End If
         End If
@@ -1069,6 +1074,10 @@ Partial Public Class ucAnnotate
                 Dim AnnoFileName As String = System.IO.Path.Combine(AnnoPath, Anno.Name) & ".xml"
 
                 Dim mySerializer As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(GetType(CAnnotationSet))
+                ' The set is serialized before its old file is deleted, so a set that cannot be
+                ' serialized keeps its old file.
+                Dim mySerialized As New System.IO.MemoryStream
+                mySerializer.Serialize(mySerialized, Anno)
 
                 ' The old file is deleted first because OpenOrCreate does not truncate. Shorter
                 ' content would otherwise leave old bytes at the end.
@@ -1077,13 +1086,13 @@ Partial Public Class ucAnnotate
                 End If
 
                 Dim myFileStream As System.IO.FileStream = New System.IO.FileStream(AnnoFileName, IO.FileMode.OpenOrCreate)
-                mySerializer.Serialize(myFileStream, Anno)
+                mySerialized.WriteTo(myFileStream)
                 myFileStream.Close()
                 myFileStream.Dispose()
             Next
             SetSessionValueAnnotions()
-        Catch
-
+        Catch ex As Exception
+            MsgBox("Fehler beim speichern der Beschriftungssätze!" & ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 
@@ -1103,7 +1112,12 @@ Partial Public Class ucAnnotate
                 Dim myFileStream As System.IO.FileStream = New System.IO.FileStream(filepath, IO.FileMode.Open)
                 Dim mySerializer As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(GetType(CAnnotationSet))
                 ' Call the Deserialize method and cast to the object type.
-                Dim Anno As CAnnotationSet = CType(mySerializer.Deserialize(myFileStream), CAnnotationSet)
+                Dim Anno As CAnnotationSet
+                Try
+                    Anno = CType(mySerializer.Deserialize(myFileStream), CAnnotationSet)
+                Finally
+                    myFileStream.Close()
+                End Try
 
                 'Alte Annotations-Files compatible machen
                 If Anno.HTMLCode = String.Empty Then
@@ -1279,11 +1293,12 @@ Partial Public Class ucAnnotate
     End Sub
 
     ''' <summary>
-    ''' The nudge buttons need at least one checked set and at least one selected element.
+    ''' The nudge buttons need at least one checked set, at least one selected element and a group
+    ''' level of 100 or less.
     ''' </summary>
     Private Sub EnableDisableFastPosEdit()
         'Wenn beschriftung ausgewählt und Active ist dann kann die positionierung auch verwendet werden
-        Dim enable As Boolean? = If(Me.lvAnnoSets.CheckedItems.Count > 0, XMLDocument.XMLDoc.CurrentXMLDoc?.GraphDoc?.SelectedObjects?.Count > 0, False)
+        Dim enable As Boolean? = If(Me.lvAnnoSets.CheckedItems.Count > 0 AndAlso PlugInLib.PlugInManager.Instance.SecurityProvider.GetInheritedSecPolicy("Beschriften").GroupLevel <= 100, XMLDocument.XMLDoc.CurrentXMLDoc?.GraphDoc?.SelectedObjects?.Count > 0, False)
         If enable.HasValue Then
             cmdEditPosXPos.Enabled = enable
             cmdEditPosXNeg.Enabled = enable

@@ -8,6 +8,13 @@ Public Class AnnotateTests
     Public Sub AnnotatingBuildsALabelPerElementThatPassesTheFiltersAndOffDetachesIt()
         Annotate.chkAnnotate.Checked = True
         Assert.True(Plan.HasExternalDrawObjectsDelegate("AnnoHandler"))
+        ' A repaint before the first rebuild draws nothing.
+        Using image As New Bitmap(10, 10), g As Graphics = Graphics.FromImage(image)
+            Annotate.AnnoExtDraw(Plan, New ISH.ISH2DEngine.ISHDocuments.ExternalDrawObjectsEventArgs(g, ISH.ISH2DEngine.ISHDocuments.ISHGDocument.OverlayDrawModeEnum.Screen))
+        End Using
+        ' The same placeholder twice in one text.
+        Dim raumnummer As CAnnotationSet = CType(Template("Raumnummer").Tag, CAnnotationSet)
+        raumnummer.HTMLCode = raumnummer.HTMLCode.Replace(" m²", " m² &lt;NUTZUNG&gt;")
 
         Dim labels As Dictionary(Of String, List(Of CAnnotationSet)) = BuildLabels()
 
@@ -16,7 +23,7 @@ Public Class AnnotateTests
         Assert.Equal(100, Annotate.pbBuildAnnos.Value)
         ' The labels share the template's box tree, which holds the text of the last element built (F3).
         Dim words = labels("F3")(0).InitialContainer.Descendants.SelectMany(Function(b) b.Words).Select(Function(w) w.Text)
-        Assert.Equal({"1.03", "Flur", "24", "m²"}, words)
+        Assert.Equal({"1.03", "Flur", "24", "m²", "Flur"}, words)
 
         Annotate.chkAnnotate.Checked = False
         Assert.False(Plan.HasExternalDrawObjectsDelegate("AnnoHandler"))

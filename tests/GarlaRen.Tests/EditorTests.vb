@@ -45,6 +45,12 @@ Public Class LineEditorTests
         RebuildTimer.Stop()
         editor.Close()
         Assert.True(RebuildTimer.Enabled)
+
+        annotation.HorizontalAlignment = CAnnotation.HorizontalAnnotationAlignment.Rechts
+        annotation.FontStyle = FontStyle.Bold
+        Dim copy As CAnnotation = CType(annotation.Clone, CAnnotation)
+        Assert.Equal(CAnnotation.HorizontalAnnotationAlignment.Rechts, copy.HorizontalAlignment)
+        Assert.Equal(FontStyle.Bold, copy.Font.Style)
     End Sub
 End Class
 
@@ -67,6 +73,10 @@ Public Class XamlHtmlTests
         Assert.Equal("<table border=""0""><tr><td><pre><pre style=""text-align:center;""><pre style=""font-size:10pt;font-family:" & old.AnnotationModel.Font.Name & ";"">&lt;RAUM_ID&gt;</pre></pre></td></tr></table>", old.CleanHTMLCode)
 
         Assert.Equal("<HTML><BODY></BODY></HTML>", RoundTrip(""))
+
+        ' Only sizes without a unit get one, whether repeated, one the start of another, or already with a unit.
+        Dim sizes As New CAnnotationSet With {.HTMLCode = "<HTML><BODY><SPAN STYLE=""font-size:1;"">a</SPAN><SPAN STYLE=""font-size:12;"">b</SPAN><SPAN STYLE=""font-size:12;"">c</SPAN><SPAN STYLE=""font-size:10pt;"">d</SPAN></BODY></HTML>"}
+        Assert.Equal("<table border=""0""><tr><td><pre><pre style=""font-size:1pt;"">a</pre><pre style=""font-size:12pt;"">b</pre><pre style=""font-size:12pt;"">c</pre><pre style=""font-size:10pt;"">d</pre></pre></td></tr></table>", sizes.CleanHTMLCode)
     End Sub
 
     <Fact>

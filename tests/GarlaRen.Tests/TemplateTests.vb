@@ -43,6 +43,7 @@ Public Class TemplateTests
         Dim set1 As CAnnotationSet = CType(Template("Arbeitsplatz").Tag, CAnnotationSet)
         set1.ThemeName = "Büro"
         set1.DrawBorder = True
+        set1.AnnotationModel.Annos("Nutzer") = "NUTZER" & vbCrLf & "ABTEILUNG"
         Annotate.cmdSaveAnnoSets.PerformClick()
 
         Using file As New IO.FileStream(TemplateFile("Arbeitsplatz"), IO.FileMode.Open)
@@ -51,8 +52,15 @@ Public Class TemplateTests
             Assert.True(loaded.DrawBorder)
             Assert.Equal(set1.HTMLCode, loaded.HTMLCode)
             Assert.Equal({"Platz", "Nutzer"}, loaded.AnnotationModel.Annos.Keys)
+            Assert.Equal({"AP_NR", "NUTZER" & vbCrLf & "ABTEILUNG"}, loaded.AnnotationModel.Annos.Values)
             Assert.Equal(CAnnotationSet.AnnotationAligmentEnum.ErsterPunkt, loaded.AligmentPoint)
         End Using
+
+        ' A template that cannot be saved gives a message.
+        Annotate.txtAnnoSetName.Text = "Raum/Flur"
+        Annotate.cmdNewAnnoSet.PerformClick()
+        Annotate.cmdSaveAnnoSets.PerformClick()
+        Assert.StartsWith("Fehler beim speichern der Beschriftungssätze!", Assert.Single(Messages))
     End Sub
 
     <Fact>
@@ -140,5 +148,10 @@ Public Class RestrictedUserTests
         Assert.False(Annotate.cmdClearAnnos.Visible)
         Assert.False(Annotate.lvAnnoSets.LabelEdit)
         Assert.False(Annotate.cmnuPositionEdit.Enabled)
+
+        PlugInLib.PlugInManager.Instance.SelectObjects({Element("F1")})
+        Assert.False(Annotate.cmdEditPosXPos.Enabled)
+        Assert.False(Annotate.cmdEditPosUnHide.Enabled)
+        Assert.False(Annotate.cmdEditPosReset.Enabled)
     End Sub
 End Class
