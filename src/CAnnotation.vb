@@ -316,7 +316,8 @@ Public Class CAnnotation
             ' A piece without STX is a further line of the value before it, which held a CR.
             If lastKey IsNot Nothing Then m_Annos(lastKey) &= vbCr & line
           ElseIf line.Replace(vbStx, "") <> String.Empty Then
-            ' A piece made only of STX is skipped.
+            ' A piece made only of STX is skipped. A duplicate key throws in Add below, and its
+            ' further lines are dropped with it.
             lastKey = Nothing
             Dim key As String = line.Split(vbStx)(0)
             Dim annoValue As String = line.Split(vbStx)(1)

@@ -1117,6 +1117,7 @@ Partial Public Class ucAnnotate
                     Anno = CType(mySerializer.Deserialize(myFileStream), CAnnotationSet)
                 Finally
                     myFileStream.Close()
+                    myFileStream.Dispose()
                 End Try
 
                 'Alte Annotations-Files compatible machen
@@ -1124,9 +1125,6 @@ Partial Public Class ucAnnotate
                     ' Older files without HTMLCode are converted on load.
                     Anno.GetHTMLFromOld()
                 End If
-
-                myFileStream.Close()
-                myFileStream.Dispose()
 
                 Dim Item As ListViewItem = lvAnnoSets.Items.Add(Anno.Name, Anno.Name, "")
                 ' Tag is assigned after Checked here. ItemCheck therefore finds no set and does
