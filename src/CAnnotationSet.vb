@@ -60,7 +60,7 @@ Public Class CAnnotationSet
     Private m_HTML As String
 
 
-    Private tMetm_MetaImage As Imaging.Metafile
+    Private m_MetaImage As Imaging.Metafile
     Private m_StartFontSize As Single = 12.0F
     Private m_Stream As IO.MemoryStream
 
@@ -115,7 +115,7 @@ Public Class CAnnotationSet
                 ' same stream again, so it is rewound first.
                 m_Stream.Position = 0
 
-                Dim m_Image As Image = Imaging.Metafile.FromStream(m_Stream)
+                Dim tImage As Image = Imaging.Metafile.FromStream(m_Stream)
 
                 ' A start size of zero is replaced by the first fsize seen. pst scales the image
                 ' by fsize / start size: for an image 200 wide, scale 1, start 12 and fsize 24,
@@ -125,8 +125,8 @@ Public Class CAnnotationSet
 
                 Dim scale As Single = CalcScale(baseArea)
 
-                Dim aw As Single = (m_Image.Width * scale) / pst
-                Dim ah As Single = (m_Image.Height * scale) / pst
+                Dim aw As Single = (tImage.Width * scale) / pst
+                Dim ah As Single = (tImage.Height * scale) / pst
 
                 Dim yAnno As Single
                 ' Oben places the top fsize above y, Unten places the bottom fsize below y, and
@@ -163,7 +163,7 @@ Public Class CAnnotationSet
                         g.DrawRectangle(New Pen(New SolidBrush(m_BorderColorC), m_BorderThickness), xAnno - m_BorderThickness / 2, yAnno - m_BorderThickness / 2, aw + 5 + m_BorderThickness, ah + m_BorderThickness)
                     End If
 
-                    g.DrawImage(m_Image, xAnno, yAnno, aw + 5, ah)
+                    g.DrawImage(tImage, xAnno, yAnno, aw + 5, ah)
                 Else
 
                     ' The blended path draws background, border and image at 40 % of their alpha.
@@ -182,11 +182,11 @@ Public Class CAnnotationSet
                     Dim ia As New ImageAttributes
                     ia.SetColorMatrix(cm)
 
-                    g.DrawImage(m_Image, New Rectangle(CType(xAnno, Integer), CType(yAnno, Integer), CType(aw, Integer), CType(ah, Integer)), 0, 0, m_Image.Width + 3, m_Image.Height, GraphicsUnit.Pixel, ia)
+                    g.DrawImage(tImage, New Rectangle(CType(xAnno, Integer), CType(yAnno, Integer), CType(aw, Integer), CType(ah, Integer)), 0, 0, tImage.Width + 3, tImage.Height, GraphicsUnit.Pixel, ia)
 
                 End If
                 ' Only the decoded image is disposed; the stream is kept for the next draw.
-                m_Image.Dispose()
+                tImage.Dispose()
             Catch ex As Exception
 
             End Try

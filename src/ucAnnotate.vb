@@ -917,15 +917,15 @@ Partial Public Class ucAnnotate
             If lvAnnoSets.Items.ContainsKey(txtAnnoSetName.Text.ToLower) Then
                 MsgBox("Eine Beschriftung mit dem selben Namen existiert bereits!", MsgBoxStyle.Information, "")
             Else
-                Dim mii As ListViewItem = lvAnnoSets.Items.Add(txtAnnoSetName.Text.ToLower, txtAnnoSetName.Text, "")
+                Dim Item As ListViewItem = lvAnnoSets.Items.Add(txtAnnoSetName.Text.ToLower, txtAnnoSetName.Text, "")
                 Dim AnnoSet As CAnnotationSet = New CAnnotationSet(txtAnnoSetName.Text, CAnnotationSet.ObjectTypeEnum.Area)
                 AnnoSet.AnnotationModel = New CAnnotation
                 AnnoSet.AnnotationModel.AnnoSetId = txtAnnoSetName.Text
                 AnnoSet.HTMLCode = ""
-                mii.Tag = AnnoSet
+                Item.Tag = AnnoSet
                 ' Tag must be set before this line. Checking raises ItemCheck, which reads the Tag
                 ' and marks the new set Active.
-                mii.Checked = True
+                Item.Checked = True
 
                 m_AnnoSets.Add(AnnoSet)
             End If
@@ -1208,9 +1208,9 @@ Partial Public Class ucAnnotate
         ' Timers.Timer raises Elapsed on a pool thread. The rebuild is sent to the dispatcher of
         ' the thread that constructed the control, so the worker and the controls are started from
         ' that thread.
-        Dim diambox As System.Windows.Threading.Dispatcher = System.Windows.Threading.Dispatcher.FromThread(m_MainThread)
+        Dim mainDispatcher As System.Windows.Threading.Dispatcher = System.Windows.Threading.Dispatcher.FromThread(m_MainThread)
 
-        diambox.Invoke(cbdelegate, New Object(1) {})
+        mainDispatcher.Invoke(cbdelegate, New Object(1) {})
     End Sub
 
     Sub New()
@@ -1342,7 +1342,7 @@ Partial Public Class ucAnnotate
                                  End Sub)
     End Sub
 
-    Private Sub cmdEditPosRotCounterCCW_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdEditPosRotCCW.Click
+    Private Sub cmdEditPosRotCCW_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdEditPosRotCCW.Click
         ApplyFastEditValueChange(Sub(row)
                                      row("Rotation") -= FastEditRotInc
                                      row("Rotation") = row("Rotation") Mod 360
