@@ -53,7 +53,7 @@ Public Class CAnnotation
   Private m_Font As System.Drawing.Font = New System.Drawing.Font("Arial", 10, FontStyle.Regular)
 
   Private m_ShowNames As Boolean = True
-  Private m_VerticalAlignment As VerticalAnnotationAlignment = Global.GarlaRen.CAnnotation.VerticalAnnotationAlignment.Zentriert
+  Private m_VerticalAlignment As VerticalAnnotationAlignment = VerticalAnnotationAlignment.Zentriert
   Private m_HorizontalAlignment As HorizontalAnnotationAlignment = HorizontalAnnotationAlignment.Zentriert
 
   <DisplayName("Leertext"), Category("Darstellung"), XmlElement("ReplaceText")> _
@@ -305,8 +305,7 @@ Public Class CAnnotation
     Set(value As String)
       ' Entries are added to the existing dictionary, which is not cleared first. A duplicate key
       ' throws inside the Try and is skipped, so the first occurrence wins.
-      Dim AnnoBase64 As String = value
-      Dim AnnoDecodedString As String = Encoding.UTF8.GetString(Convert.FromBase64String(AnnoBase64))
+      Dim AnnoDecodedString As String = Encoding.UTF8.GetString(Convert.FromBase64String(value))
       Dim AnnoLines() As String = AnnoDecodedString.Split(vbCr)
       Dim lastKey As String = Nothing
       ' The piece after the trailing CR belongs to no entry.
@@ -342,7 +341,6 @@ Public Class CAnnotation
     rot.RotateAt(CSng(Rotation), New PointF(x, y))
     g.Transform = rot
     Dim drawFont As Font = New Drawing.Font(Font.FontFamily.Name, fsize, Font.Style)
-    Dim drawFontBold As Font = New Drawing.Font(Font.FontFamily.Name, fsize, FontStyle.Bold)
     Dim drawFontCurrent As Font
     Dim drawBrush As Brush = Brushes.Black
     Dim lineCount As Integer = 0
@@ -350,7 +348,6 @@ Public Class CAnnotation
       ' CRLF is normalised to CR and empty pieces are removed. The number of pieces decides
       ' between the single-line and multi-line branches.
       Dim annoText As String() = m_Annos(key).Replace(vbCrLf, vbCr).Split(New Char() {CChar(vbCr)}, StringSplitOptions.RemoveEmptyEntries)
-      Dim annoValue As String = m_Annos(key)
       drawFontCurrent = drawFont
       drawBrush = Brushes.Black
       If annoText.Length = 1 Then
@@ -395,7 +392,6 @@ Public Class CAnnotation
     ' The saved transform is restored so that later drawing on g is not rotated.
     g.Transform = rot_old
     drawFont.Dispose()
-    drawFontBold.Dispose()
     rot.Dispose()
     rot_old.Dispose()
   End Sub

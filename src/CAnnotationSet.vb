@@ -239,8 +239,6 @@ Public Class CAnnotationSet
 
             m_HTML = HTMLCode
 
-            Dim mHtmlCode As String = CleanHTMLCode
-
             Dim tm As New IO.MemoryStream()
 
             hdc = g.GetHdc()
@@ -756,9 +754,7 @@ Public Property Name() As String
             ' Removes spaces inside escaped placeholders, so "&lt;Field Name&gt;" becomes
             ' "&lt;FieldName&gt;".
             Dim m3 As Text.RegularExpressions.Match = TagRegEx.Match(myHtmlCode)
-            Dim m4 As String
             While m3.Success
-                m4 = m3.Value
                 myHtmlCode = myHtmlCode.Replace(m3.Value, m3.Value.Replace(" ", ""))
                 m3 = m3.NextMatch
             End While

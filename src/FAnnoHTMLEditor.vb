@@ -62,7 +62,7 @@ Public Class FAnnoHTMLEditor
         ucAnnotate.GetTags(AnnotationSet.HTMLCode, LRegexTag, LDicTags)
 
         'creates the structure for rereading
-        Dim LAnnotationPropVal = From LBase In LGDoc.GraphObjects.Cast(Of Object)().Select(Function(base) DirectCast(base, ISHGBase))
+        Dim LAnnotationPropVal = From LBase In LGDoc.GraphObjects.Cast(Of ISHGBase)()
                                  From LTagName In LDicTags.Keys
                                  Select base = LBase, Tag = LTagName, value = ucAnnotate.GetPropValue(LBase, LTagName, m_CollectedData)
 

@@ -288,7 +288,7 @@ Public Class FPositionierung
                     ' stay written.
                     If dr("scale") > 0 AndAlso dr("scale") <= 10 AndAlso Daten <> False Then
                         Dim sql As String = "select * " & vbCrLf
-                        sql &= "From t_fm_elementposition Where rkv_id ='" & dr("rkv_id").ToString.Replace("'", "''") & "' and Beschriftung ='" & lbBeschriftung.Text.ToString.Replace("'", "''") & "'"
+                        sql &= "From t_fm_elementposition Where rkv_id ='" & dr("rkv_id").ToString.Replace("'", "''") & "' and Beschriftung ='" & lbBeschriftung.Text.Replace("'", "''") & "'"
                         Dim dt As DataTable
                         dt = m_ds.RunQuery(sql)
 
@@ -359,7 +359,7 @@ Public Class FPositionierung
     Private Sub cmdSaveEingabe_Click(sender As Object, e As EventArgs) Handles cmdSaveEingabe.Click
         Try
             For Each dr As DataRow In m_dt.Rows
-                Dim sql As String = "select * from t_fm_elementposition where rkv_id='" & dr("rkv_id").ToString.Replace("'", "''") & "' and Beschriftung ='" & lbBeschriftung.Text.ToString.Replace("'", "''") & "'"
+                Dim sql As String = "select * from t_fm_elementposition where rkv_id='" & dr("rkv_id").ToString.Replace("'", "''") & "' and Beschriftung ='" & lbBeschriftung.Text.Replace("'", "''") & "'"
 
                 Dim dt As DataTable
                 dt = m_ds.RunQuery(sql)

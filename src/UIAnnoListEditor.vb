@@ -48,8 +48,6 @@ Public Class UIAnnoListEditor
             edSvc.ShowDialog(editForm)
             If (context.Instance.GetType().Name = GetType(CAnnotation).Name) Then
                 CType(context.Instance, CAnnotation).Annos = editForm.Annos
-            Else
-                value = CType(value, Object)
             End If
         End If
         Return value

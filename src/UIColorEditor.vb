@@ -53,8 +53,7 @@ Public Class UIColorEditor
                 Dim t_Rot As String = Hex(cd.Color.R).PadLeft(2, "0"c)
                 Dim t_Gruen As String = Hex(cd.Color.G).PadLeft(2, "0"c)
                 Dim t_Blau As String = Hex(cd.Color.B).PadLeft(2, "0"c)
-                Dim t_html As String = t_Rot & t_Gruen & t_Blau
-                value = "#" & t_html
+                value = "#" & t_Rot & t_Gruen & t_Blau
             End If
         End If
         Return value

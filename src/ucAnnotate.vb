@@ -30,8 +30,6 @@ Partial Public Class ucAnnotate
 
     Private m_RKVBlockPoints As Dictionary(Of String, ISHPoint)
 
-    Private CollectedDataChangedEvent As EventHandler
-
 
     ''' <summary>
     ''' Raster operation codes for the dwRop argument of GDI BitBlt.
@@ -330,9 +328,6 @@ Partial Public Class ucAnnotate
                                                 additionalRot = item.Rotation
                                                 hidden = item.Hidden
 
-                                                Dim tpoint As New PointF
-                                                tpoint.X = vBasePnt.X
-                                                tpoint.Y = vBasePnt.Y
                                                 BasePnt = ISH2DEngine.Math.Math.RotateVector(BasePnt, PosPnt, XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.Rotation)
                                             End If
 
@@ -689,7 +684,6 @@ Partial Public Class ucAnnotate
 
             Dim GraphicsUsage As Int64 = 0
             Dim BuildStartTime As Date = Now
-            Dim dummy = BuildStartTime.Ticks
 
             Dim j As Integer = AnnoSets.Count * AnnoList.Count
             ' Percent per step. Example: 2 sets × 50 elements gives j = 100, so each step adds 1
@@ -1185,11 +1179,10 @@ Partial Public Class ucAnnotate
 
 
     Public Overrides Sub CollectedDataChanged(ByVal sender As Object)
-        CollectedDataChangedEvent = New EventHandler(AddressOf InternalDataChanged)
         Dim tdata As Object = PlugInManager.QueryInformation("CollectedData", "GarlaRen.DRARALIODataCollector", "Annotate")
         ' Invoke blocks the caller until InternalDataChanged has run on the UI thread. The data
         ' travels as the sender argument.
-        Me.Invoke(CollectedDataChangedEvent, New Object() {tdata, Nothing})
+        Me.Invoke(New EventHandler(AddressOf InternalDataChanged), New Object() {tdata, Nothing})
     End Sub
 
 
