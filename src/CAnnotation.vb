@@ -459,8 +459,8 @@ Public Class ClassComparer
   Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
     Dim property_Info As System.Reflection.PropertyInfo = x.GetType().GetProperty(Me.PropertyToSort)
 
-    ' SortOrder 0 (None) makes every pair equal. Descending only swaps the sign of the result.
-    If Me.SortOrder = 0 OrElse property_Info.GetValue(x, Nothing) = property_Info.GetValue(y, Nothing) Then
+    ' SortOrder.None makes every pair equal. Descending only swaps the sign of the result.
+    If Me.SortOrder = SortOrder.None OrElse property_Info.GetValue(x, Nothing) = property_Info.GetValue(y, Nothing) Then
       Return 0
     ElseIf property_Info.GetValue(x, Nothing) > property_Info.GetValue(y, Nothing) Then
       If Me.SortOrder = SortOrder.Ascending Then
