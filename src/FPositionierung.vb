@@ -273,7 +273,7 @@ Public Class FPositionierung
     End Sub
 
     Private Sub Speichern()
-        Dim Daten As Boolean = True
+        Dim DatenGueltig As Boolean = True
         Try
             For Each dr As DataRow In m_dt.Rows
                 If dr.RowState = DataRowState.Modified Then
@@ -286,7 +286,7 @@ Public Class FPositionierung
                     ' throws, and the error is logged. Once one row fails the range 0 < scale <=
                     ' 10, all later modified rows are skipped. Rows written before the failure
                     ' stay written.
-                    If dr("scale") > 0 AndAlso dr("scale") <= 10 AndAlso Daten <> False Then
+                    If dr("scale") > 0 AndAlso dr("scale") <= 10 AndAlso DatenGueltig <> False Then
                         Dim sql As String = "select * " & vbCrLf
                         sql &= "From t_fm_elementposition Where rkv_id ='" & dr("rkv_id").ToString.Replace("'", "''") & "' and Beschriftung ='" & lbBeschriftung.Text.Replace("'", "''") & "'"
                         Dim dt As DataTable
@@ -331,14 +331,14 @@ Public Class FPositionierung
                         End If
                     Else
                         MsgBox("Die Skalierung darf nur im Bereich 0,1-10 sein!", MsgBoxStyle.Information)
-                        Daten = False
+                        DatenGueltig = False
                     End If
 
 
                 End If
             Next
             ' When validation failed, the grid keeps its edits and is not reloaded.
-            If Daten = True Then
+            If DatenGueltig = True Then
                 'die Daten noch mal aus der Datenbank holen, damit das Update auf dem Bildschirm klappt
                 LoadAlleElemente()
                 LoadDaten()

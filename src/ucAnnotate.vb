@@ -16,9 +16,10 @@ Partial Public Class ucAnnotate
     Inherits ISH.PlugInLib.AbstractPlugInUC
 
     ''' <summary>
-    ''' Separate from m_Annotations below. cmdUpdate_Click reads this one.
+    ''' Line-based annotations (CAnnotation) per element, separate from the label sets in
+    ''' m_Annotations below. cmdUpdate_Click reads this one.
     ''' </summary>
-    Private m_Annotaions As New Dictionary(Of String, List(Of CAnnotation))
+    Private m_LineAnnotations As New Dictionary(Of String, List(Of CAnnotation))
     ''' <summary>
     ''' Built label sets per graph element Name. Written by BuildAnnotations and read by
     ''' AnnoExtDraw.
@@ -1032,7 +1033,7 @@ Partial Public Class ucAnnotate
         Try
             ' Copies the template's scale, offsets and font size onto each built annotation. The
             ' template is found through the list item keyed by AnnoSetId.
-            For Each annolist As List(Of CAnnotation) In m_Annotaions.Values
+            For Each annolist As List(Of CAnnotation) In m_LineAnnotations.Values
                 For Each Annotation As CAnnotation In annolist
                     Dim hlpAnno As CAnnotationSet = CType(lvAnnoSets.Items(Annotation.AnnoSetId).Tag, CAnnotationSet)
 
