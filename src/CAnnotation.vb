@@ -341,6 +341,7 @@ Public Class CAnnotation
     rot.RotateAt(CSng(Rotation), New PointF(x, y))
     g.Transform = rot
     Dim drawFont As Font = New Drawing.Font(Font.FontFamily.Name, fsize, Font.Style)
+    Dim drawFontBold As Font = New Drawing.Font(Font.FontFamily.Name, fsize, FontStyle.Bold)
     Dim drawFontCurrent As Font
     Dim drawBrush As Brush = Brushes.Black
     Dim lineCount As Integer = 0
@@ -392,6 +393,7 @@ Public Class CAnnotation
     ' The saved transform is restored so that later drawing on g is not rotated.
     g.Transform = rot_old
     drawFont.Dispose()
+    drawFontBold.Dispose()
     rot.Dispose()
     rot_old.Dispose()
   End Sub
